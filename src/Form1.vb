@@ -105,6 +105,7 @@ Public Class Form1
 		btn_Stop.Enabled = False
 		btn_Start.Enabled = True
 		lbl_Version.Text = VERSION
+		AddHandler My.Application.UnhandledException, AddressOf MyApplication_UnhandledException
 
 		My.Computer.Clipboard.SetText(1)
 		Me.MaximizeBox = False
@@ -373,7 +374,7 @@ Public Class Form1
 			Massstab = 160
 			Geber_Wirkdurchmesser = 3.75
 		ElseIf DB_Massstab.SelectedIndex = 3 Then
-			Massstab = 48
+			Massstab = 45
 			Geber_Wirkdurchmesser = 5.95
 		ElseIf DB_Massstab.SelectedIndex = 4 Then
 			Massstab = 32
