@@ -79,7 +79,7 @@ Public Class SerialPort
 		Do
 			SyncLock Puffer
 				PrüfeOffen()
-				Einlesen(Datei)
+				Einlesen()
 				For i As Integer = 0 To Puffer.Count - Ende.Length
 					If Puffer.Skip(i).Take(Ende.Length).SequenceEqual(Ende) Then
 						Dim Zeile As String = Encoding.GetString(Puffer.Take(i).ToArray())
@@ -100,9 +100,9 @@ Public Class SerialPort
 	End Sub
 
 	' Moves what was appended to the port's file into the buffer; returns the number of new bytes.
-	Private Function Einlesen(Stream As FileStream) As Integer
+	Private Function Einlesen() As Integer
 		Dim Block(READ_BUFFER_SIZE - 1) As Byte
-		Dim Anzahl As Integer = Stream.Read(Block, 0, Block.Length)
+		Dim Anzahl As Integer = Datei.Read(Block, 0, Block.Length)
 		Puffer.AddRange(Block.Take(Anzahl))
 		Return Anzahl
 	End Function
@@ -113,10 +113,10 @@ Public Class SerialPort
 			Dim Neu As Integer, Anzahl As Integer
 			SyncLock Puffer
 				If Datei IsNot Stream Then Exit Sub
-				Neu = Einlesen(Datei)
+				Neu = Einlesen()
 				Anzahl = Puffer.Count
 			End SyncLock
-			If Anzahl > READ_BUFFER_SIZE Then
+			If Neu > 0 AndAlso Anzahl > READ_BUFFER_SIZE Then
 				RaiseEvent ErrorReceived(Me, New SerialErrorReceivedEventArgs With {.EventType = SerialError.RXOver})
 			End If
 			If Neu > 0 AndAlso Anzahl >= ReceivedBytesThreshold Then

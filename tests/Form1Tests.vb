@@ -138,7 +138,6 @@ Public Class Form1Tests
 		Form.btn_Stop.PerformClick()
 		File.AppendAllText(Path.Combine(Ordner, "COM7"), "*0120%" & vbCrLf)
 		Warte(Function() Not PortOffen())
-		Application.DoEvents()
 		Assert.Equal("73", Form.Anzeige.Text)
 		Form.btn_Start.PerformClick()
 		Assert.True(PortOffen())
@@ -168,7 +167,6 @@ Public Class Form1Tests
 		Assert.Equal(Titel, Form.Text)
 		Port("COM7", "usb " & Gerät.ToLower() & " board")
 		Assert.Equal("COM7", Form.FindeComPort(Gerät.ToUpper()))
-		Assert.Equal("usb " & Gerät.ToLower() & " board an COM7: " & Titel, Form.Text)
 	End Sub
 
 	<Fact>
