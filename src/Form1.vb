@@ -221,7 +221,8 @@ Public Class Form1
 							Wertestring.Length - (KENNUNG_START & KENNUNG_ENDE).Length)
 			Wertestring = Microsoft.VisualBasic.Left(Wertestring, 4)
 
-			Geschwindigkeitswert = CInt(Wertestring)
+			' A marked line that is no number changes nothing, as an unmarked one.
+			If Not Integer.TryParse(Wertestring, Geschwindigkeitswert) Then Exit Sub
 
 			' Revolutions of the sensor wheel (count / 8 pulses) times the circumference (diameter
 			' × π), scaled by 36/10000 and then multiplied by the model scale. Example for H0:
@@ -282,11 +283,12 @@ Public Class Form1
 			Else
 				Wertestring = ComPort.ReadLine()
 				' DataReceived runs off the UI thread. WerteSpeichern touches controls, so it is
-				' marshalled to the UI thread with Invoke.
-				Me.Invoke(New EmpfangeneDatenVerarbeiten(AddressOf WerteSpeichern), Wertestring)
+				' marshalled to the UI thread with BeginInvoke, which does not wait: the UI thread may
+				' itself be waiting in ComPort.Close for this handler to return.
+				Me.BeginInvoke(New EmpfangeneDatenVerarbeiten(AddressOf WerteSpeichern), Wertestring)
 			End If
 		Catch ex As Exception
-			Me.Invoke(New EmpfangeneDatenVerarbeiten(AddressOf WerteSpeichern), "IOException in DataReceived")
+			Me.BeginInvoke(New EmpfangeneDatenVerarbeiten(AddressOf WerteSpeichern), "IOException in DataReceived")
 		End Try
 	End Sub
 

@@ -26,6 +26,7 @@ Public Class SerialPort
 
 	Private Const READ_BUFFER_SIZE As Integer = 4096
 	Private ReadOnly Puffer As New List(Of Byte)
+	Private ReadOnly Ereignis As New Object
 	Private Datei As FileStream
 
 	Public Shared Function GetPortNames() As String()
@@ -53,11 +54,14 @@ Public Class SerialPort
 		Leser.Start(Stream)
 	End Sub
 
-	' May be called from a DataReceived handler: it only ends the reading thread, never waits for it.
+	' Waits, as the real port does, until a running DataReceived handler has returned; called
+	' from inside that handler, it does not wait.
 	Public Sub Close()
-		SyncLock Puffer
-			If Datei IsNot Nothing Then Datei.Dispose()
-			Datei = Nothing
+		SyncLock Ereignis
+			SyncLock Puffer
+				If Datei IsNot Nothing Then Datei.Dispose()
+				Datei = Nothing
+			End SyncLock
 		End SyncLock
 	End Sub
 
@@ -120,7 +124,9 @@ Public Class SerialPort
 				RaiseEvent ErrorReceived(Me, New SerialErrorReceivedEventArgs With {.EventType = SerialError.RXOver})
 			End If
 			If Neu > 0 AndAlso Anzahl >= ReceivedBytesThreshold Then
-				RaiseEvent DataReceived(Me, New SerialDataReceivedEventArgs())
+				SyncLock Ereignis
+					RaiseEvent DataReceived(Me, New SerialDataReceivedEventArgs())
+				End SyncLock
 			Else
 				Thread.Sleep(20)
 			End If

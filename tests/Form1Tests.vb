@@ -142,6 +142,13 @@ Public Class Form1Tests
 		Form.btn_Start.PerformClick()
 		Assert.True(PortOffen())
 		Assert.Equal("88", Messe(120))
+		' A reading taken while the UI thread is busy must not keep the port from closing.
+		File.AppendAllText(Path.Combine(Ordner, "COM7"), "*0100%" & vbCrLf)
+		Threading.Thread.Sleep(500)
+		Dim Schließen As Task = Task.Run(Sub() Feld("ComPort").GetValue(Form).Close())
+		Dim Geschlossen As Boolean = Schließen.Wait(2000)
+		Warte(Function() Schließen.IsCompleted)
+		Assert.True(Geschlossen)
 	End Sub
 
 	<Fact>
