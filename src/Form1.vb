@@ -109,8 +109,8 @@ Public Class Form1
 
 		My.Computer.Clipboard.SetText(1)
 		Me.MaximizeBox = False
-		' Returns Nothing when no matching device exists. Then no entry is selected, and Start
-		' stops at the check in 49.
+		' Returns Nothing when no matching device exists. Then no entry is selected, and
+		' btn_Start_Click stops at its check of SelectedIndex.
 		ComPortName = FindeComPort(GERAETE_NAME)
 
 		Dim ArduPorts() As String = SerialPort.GetPortNames
@@ -160,7 +160,7 @@ Public Class Form1
 								Suchergebnis = myPropertyData.Value.ToString()
 								Me.Text = Ergebnis & " an " & Suchergebnis & ": " & Me.Text
 								If GeräteGefunden Then
-									' Leaves only the property loop; the check at 162 leaves the
+									' Leaves only the property loop; the check after it leaves the
 									' device loop.
 									Exit For
 								End If
@@ -212,7 +212,7 @@ Public Class Form1
 		GeschwindigkeitsAnzahl += 1
 
 		' Lines without both marks only increase the counters and change nothing else. This
-		' includes the error text sent from 259.
+		' includes the error text sent from ArduPort_DataReceived.
 		If Wertestring.StartsWith(KENNUNG_START) _
 										AndAlso Wertestring.EndsWith(KENNUNG_ENDE) Then
 			' Removes the one-character start and end marks, e.g. "*0123%" → "0123". ReadLine has
@@ -252,13 +252,13 @@ Public Class Form1
 
 
 			If Not Geschwindigkeit = 0 Then
-				' Non-zero speeds below 5 are raised to 5 after the display was already set at
-				' 217. So the display can show 3 while the clipboard and the copy buttons get 5.
+				' Non-zero speeds below 5 are raised to 5 after the display was already set
+				' above. So the display can show 3 while the clipboard and the copy buttons get 5.
 				If (Geschwindigkeit < 5) Then
 					Geschwindigkeit = 5
 				End If
 				' The speed reaches the clipboard only once per run. That run must first have read
-				' 0, then collected 20 non-zero readings. The counter at 224 is reset only on
+				' 0, then collected 20 non-zero readings. Anzahl_vergangener_Sekunden is reset only on
 				' reaching 20, not when the speed drops to 0.
 				If (konstante_Geschwindigkeit And neue_Messung And AutoClipboard) Then
 					My.Computer.Clipboard.SetText(Geschwindigkeit)
