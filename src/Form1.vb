@@ -113,8 +113,7 @@ Public Class Form1
 		' btn_Start_Click stops at its check of SelectedIndex.
 		ComPortName = FindeComPort(GERAETE_NAME)
 
-		Dim ArduPorts() As String = SerialPort.GetPortNames
-		For Each PortName As String In ArduPorts
+		For Each PortName As String In SerialPort.GetPortNames
 			cmb_Ports.Items.Add(PortName)
 			If PortName = ComPortName Then
 				cmb_Ports.SelectedIndex = cmb_Ports.Items.Count - 1
@@ -228,7 +227,7 @@ Public Class Form1
 			' × π), scaled by 36/10000 and then multiplied by the model scale. Example for H0:
 			' count 100 → 12.5 rev × 5.95 × π ≈ 233.65 → × 0.0036 ≈ 0.841 → × 87 ≈ 73.2, shown as
 			' 73.
-			Geschwindigkeit = ((Geschwindigkeitswert / (Impulse_pro_Umdrehung) * Geber_Wirkdurchmesser * 3.1415927F * 36) / 10000) * Massstab
+			Geschwindigkeit = ((Geschwindigkeitswert / Impulse_pro_Umdrehung * Geber_Wirkdurchmesser * 3.1415927F * 36) / 10000) * Massstab
 
 			If (mph) Then
 				' mph is derived by dividing the km/h value by 1.6, e.g. 73.2 → 45.7 → 46.
