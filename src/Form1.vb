@@ -139,15 +139,15 @@ Public Class Form1
 		Dim myManagementObjectSearcher As New ManagementObjectSearcher("SELECT Description, DeviceID FROM Win32_SerialPort")
 		Dim myManagementObjectCollection As ManagementObjectCollection = myManagementObjectSearcher.Get()
 		Dim GeräteGefunden As Boolean = False
-		Dim Ergebnis As String = ""
+		Dim Beschreibung As String = ""
 
 		For Each MyManagementObject As ManagementObject In myManagementObjectCollection
 			For Each myPropertyData As PropertyData In MyManagementObject.Properties
 				Select Case myPropertyData.Name
 
 					Case "Description"
-						Ergebnis = myPropertyData.Value.ToString()
-						If Ergebnis.ToLower.Contains(TeilGerätename.ToLower) Then
+						Beschreibung = myPropertyData.Value.ToString()
+						If Beschreibung.ToLower.Contains(TeilGerätename.ToLower) Then
 							GeräteGefunden = True
 						Else
 							GeräteGefunden = False
@@ -157,7 +157,7 @@ Public Class Form1
 						If (GeräteGefunden) Then
 							If myPropertyData.Value.ToString().StartsWith("COM") Then
 								Suchergebnis = myPropertyData.Value.ToString()
-								Me.Text = Ergebnis & " an " & Suchergebnis & ": " & Me.Text
+								Me.Text = Beschreibung & " an " & Suchergebnis & ": " & Me.Text
 								If GeräteGefunden Then
 									' Leaves only the property loop; the check after it leaves the
 									' device loop.
